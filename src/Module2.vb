@@ -63,8 +63,8 @@ Module Module2
     End Sub
 
     ''' <summary>
-    ''' Returns the text up to and including the last "\", e.g. "C:\Addins\Weld.dll" gives
-    ''' "C:\Addins\". The trailing backslash is what LoadStringData and SaveData expect.
+    ''' Returns the text up to and including the last directory separator, e.g. "C:\Addins\Weld.dll"
+    ''' gives "C:\Addins\". The trailing separator is what LoadStringData and SaveData expect.
     ''' </summary>
     Public Function GetPathFolder(ByVal FullFilePath As String) As String
 
@@ -72,7 +72,7 @@ Module Module2
         Dim SlashPos As Integer
 
         For i = Len(FullFilePath) To 0 Step -1
-            If Mid(FullFilePath, i, 1) = "\" Then
+            If Mid(FullFilePath, i, 1) = IO.Path.DirectorySeparatorChar Then
                 SlashPos = i
                 Exit For
             End If
