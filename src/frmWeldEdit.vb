@@ -73,7 +73,7 @@ Public Class frmWeldEdit
     ''' </summary>
     Private Sub tbpEdit_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles tbpEdit.Paint
         'Изменяем размер холста для рисования
-        m_objDrawingSurface = New Bitmap(tbpEdit.ClientSize.Width, tbpEdit.ClientSize.Height, Imaging.PixelFormat.Format16bppRgb555)
+        m_objDrawingSurface = New Bitmap(tbpEdit.ClientSize.Width, tbpEdit.ClientSize.Height, Imaging.PixelFormat.Format24bppRgb)
         FormDrawWeldSymbol(chkCircle.Checked, chkAssembly.Checked, CenterX, CenterY)
         Dim objG As Graphics
         objG = e.Graphics
@@ -123,7 +123,7 @@ Public Class frmWeldEdit
     ''' </summary>
     Public Sub FormDrawWeldSymbol(ByVal DrawCircleSymbol As Boolean, ByVal DrawAssemblySymbol As Boolean, ByVal X As Integer, ByVal Y As Integer)
         'Изменяем размер холста для рисования
-        m_objDrawingSurface = New Bitmap(tbpEdit.ClientSize.Width, tbpEdit.ClientSize.Height, Imaging.PixelFormat.Format16bppRgb555)
+        m_objDrawingSurface = New Bitmap(tbpEdit.ClientSize.Width, tbpEdit.ClientSize.Height, Imaging.PixelFormat.Format24bppRgb)
         'Будем рисовать на холсте
         oG = tbpEdit.CreateGraphics()
         oG = Graphics.FromImage(m_objDrawingSurface)
@@ -420,11 +420,11 @@ Public Class frmWeldEdit
     ''' </summary>
     Private Sub cmdHelp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdHelp.Click
         Dim AppPath As String = GetPathFolder(Reflection.Assembly.GetExecutingAssembly.Location)
-        System.Diagnostics.Process.Start(AppPath & "\Help\WeldHelp.chm")
+        System.Diagnostics.Process.Start(AppPath & "Help" & IO.Path.DirectorySeparatorChar & "WeldHelp.chm")
     End Sub
     Private Sub btnGOST_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnGOST.Click
         Dim AppPath As String = GetPathFolder(Reflection.Assembly.GetExecutingAssembly.Location)
-        System.Diagnostics.Process.Start(AppPath & "\Help\GOST2.312-72.chm")
+        System.Diagnostics.Process.Start(AppPath & "Help" & IO.Path.DirectorySeparatorChar & "GOST2.312-72.chm")
     End Sub
 
     Private Sub lnkCAD_LinkClicked_1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkCAD.LinkClicked
