@@ -462,9 +462,11 @@ Public Class clsClientPosition
 
         Call LoadDataFromFile()
 
-        'removes the graphic items
-        For i = 0 To oIG.OverlayClientGraphics.Count - 1
+        'removes the graphic items, from the last, as the collections shrink
+        For i = oIG.GraphicsDataSets.Count To 1 Step -1
             oIG.GraphicsDataSets.Item(i).Delete()
+        Next
+        For i = oIG.OverlayClientGraphics.Count To 1 Step -1
             oIG.OverlayClientGraphics.Item(i).Delete()
         Next
 

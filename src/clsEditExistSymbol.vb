@@ -369,8 +369,10 @@ Imports VB = Microsoft.VisualBasic
 
         'Destroy Graphics Data Sets
         Dim k As Integer
-        For k = 0 To oIG.OverlayClientGraphics.Count - 1
+        For k = oIG.GraphicsDataSets.Count To 1 Step -1
             oIG.GraphicsDataSets.Item(k).Delete()
+        Next
+        For k = oIG.OverlayClientGraphics.Count To 1 Step -1
             oIG.OverlayClientGraphics.Item(k).Delete()
         Next
         GetCollectionsClientGraphic(CByte(255), CByte(0), CByte(0))
