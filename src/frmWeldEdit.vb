@@ -760,7 +760,7 @@ Public Class frmWeldEdit
         ' The roughness is added as a trailing "\Ra<value>\" token. For example, text "5" with
         ' roughness "6,3" saves as "5 \Ra6,3\". A roughness of spaces only adds nothing.
         If Not DeleteSpaceString(TextRoughness) = "" Then
-            If Len(TempText) > 2 AndAlso Mid(TempText, Len(TempText) - 2) = " " Then
+            If Len(TempText) > 2 AndAlso Mid(TempText, Len(TempText)) = " " Then
                 TempText = TempText & "\Ra" & TextRoughness & "\"
             Else
                 TempText = TempText & " \Ra" & TextRoughness & "\"
