@@ -44,4 +44,42 @@ Friend Class Session
     Friend Sub Click(ByVal Name As String)
         App.CommandManager.ControlDefinitions(Name).Execute()
     End Sub
+
+    ''' <summary>Runs Action and answers the message box it shows with OK; returns the message.</summary>
+    Friend Shared Function MessageOf(ByVal Action As Action) As String
+        Dim Message As String = Nothing
+        Answering(Of Form)(Sub(f)
+                               Message = CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
+                               f.Controls.OfType(Of Button).First().PerformClick()
+                           End Sub, Action)
+        Return Message
+    End Function
+
+    ''' <summary>The weld button, Ok in the dialog, the insertion point at (10, 10) and Esc.</summary>
+    Friend Sub StartPlacing(Optional ByVal Fill As Action(Of frmWeldEdit) = Nothing)
+        ClickWithDialogOk("WeldButton", Fill)
+        App.PlaceSymbol(10, 10)
+        App.PressKey(27)
+    End Sub
+
+    Friend Sub MoveAndPick(ByVal X As Double, ByVal Y As Double)
+        App.MouseInput("move", X, Y)
+        App.MouseInput("move", X, Y)
+        App.MouseInput("pick", X, Y)
+    End Sub
+
+    ''' <summary>Picks the leader's points, moves on and ends with Ok from the right-click menu.</summary>
+    Friend Function FinishPlacing(ByVal ParamArray Points() As Double) As SketchedSymbolDefinition
+        For k = 0 To Points.Length - 1 Step 2
+            MoveAndPick(Points(k), Points(k + 1))
+        Next
+        App.MouseInput("move", Points(Points.Length - 2) + 3, Points(Points.Length - 1))
+        App.RightClick()
+        Click("WeldOk")
+        Return Drawing.SketchedSymbolDefinitions(Drawing.SketchedSymbolDefinitions.Count)
+    End Function
+
+    Friend Shared Function BaseLines(ByVal Definition As SketchedSymbolDefinition) As SketchLine()
+        Return Definition.Sketch.SketchLines.Where(Function(l) l.AttributeSets.NameIsUsed("BaseLine")).ToArray()
+    End Function
 End Class
