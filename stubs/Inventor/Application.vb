@@ -82,12 +82,13 @@ Public Class Application
 End Class
 
 Public Class CommandManager
-    Public ReadOnly Property ControlDefinitions As New ControlDefinitions
+    Public ReadOnly Property ControlDefinitions As ControlDefinitions
     Public ReadOnly Property UserInputEvents As New UserInputEvents
     Private ReadOnly App As Application
 
     Friend Sub New(ByVal App As Application)
         Me.App = App
+        ControlDefinitions = New ControlDefinitions With {.App = App}
         For Each Name In {"DrawingSymbolsCmd", "SketchInsertionPtCmd", "HostPan", "HostZoomAll", "HostZoomWindow", "HostSpin",
                           "HostRepeat", "HostDelete", "HostEditSymbol", "HostCopy", "HostProperties", "HostRotate", "HostScale",
                           "HostEditDefinition", "HostHelp"}
@@ -102,6 +103,7 @@ End Class
 
 Public Class ControlDefinitions
     Inherits ItemList(Of ControlDefinition)
+    Friend App As Application
 
     Friend Sub New()
         MyBase.New(Function(d) d.InternalName)
@@ -112,7 +114,7 @@ Public Class ControlDefinitions
                                         ByVal ClientId As Object, Optional ByVal DescriptionText As String = "", Optional ByVal ToolTipText As String = "",
                                         Optional ByVal StandardIcon As Object = Nothing, Optional ByVal LargeIcon As Object = Nothing) As ButtonDefinition
         If Items.Exists(Function(d) d.InternalName = InternalName) Then Throw New ArgumentException(InternalName & " exists")
-        Dim Button As New ButtonDefinition With {.App = Application.Running, .InternalName = InternalName, .DisplayName = DisplayName}
+        Dim Button As New ButtonDefinition With {.App = App, .InternalName = InternalName, .DisplayName = DisplayName}
         Items.Add(Button)
         Return Button
     End Function

@@ -27,14 +27,15 @@ Public Class DrawingSketch
     End Function
 
     ''' <summary>
-    ''' Removes the entity, every fill region whose profile holds it, and the sketch points it created
-    ''' that nothing left uses (a point added with SketchPoints.Add stays).
+    ''' Removes the entity, every fill region and constraint that holds it, and the sketch points it
+    ''' created that nothing left uses (a point added with SketchPoints.Add stays).
     ''' </summary>
     Friend Sub Remove(ByVal Entity As SketchEntity)
         SketchLines.Items.Remove(TryCast(Entity, SketchLine))
         SketchCircles.Items.Remove(TryCast(Entity, SketchCircle))
         SketchArcs.Items.Remove(TryCast(Entity, SketchArc))
         SketchFillRegions.Items.RemoveAll(Function(r) r.Profile.Entities.Items.Contains(Entity))
+        GeometricConstraints.Remove(Entity)
         For Each Point In Entity.Points()
             If Not Point.Added AndAlso Not Entities().Any(Function(x) x.Points().Contains(Point)) Then
                 SketchPoints.Items.Remove(Point)
@@ -326,20 +327,36 @@ Public Class Attribute
     Public Property Value As Object
 End Class
 
-''' <summary>Recorded by kind, not solved.</summary>
+''' <summary>Recorded by kind with the entities they hold, not solved.</summary>
 Public Class GeometricConstraints
     Inherits ItemList(Of String)
+    Private ReadOnly Held As New List(Of Object())
+
+    Private Sub Add(ByVal Kind As String, ByVal ParamArray Entities() As Object)
+        Items.Add(Kind)
+        Held.Add(Entities)
+    End Sub
+
+    ''' <summary>A constraint goes with any entity it holds.</summary>
+    Friend Sub Remove(ByVal Entity As Object)
+        For k = Items.Count - 1 To 0 Step -1
+            If Held(k).Contains(Entity) Then
+                Items.RemoveAt(k)
+                Held.RemoveAt(k)
+            End If
+        Next
+    End Sub
 
     Public Sub AddCoincident(ByVal EntityOne As Object, ByVal EntityTwo As Object)
-        Items.Add("Coincident")
+        Add("Coincident", EntityOne, EntityTwo)
     End Sub
 
     Public Sub AddGround(ByVal Entity As Object)
-        Items.Add("Ground")
+        Add("Ground", Entity)
     End Sub
 
     Public Sub AddParallel(ByVal EntityOne As Object, ByVal EntityTwo As Object)
-        Items.Add("Parallel")
+        Add("Parallel", EntityOne, EntityTwo)
     End Sub
 End Class
 

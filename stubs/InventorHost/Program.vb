@@ -116,6 +116,7 @@ Module Program
         Next
         Out.AppendLine("selected: " & Drawing.SelectSet.Count)
         If App.RunningInteraction IsNot Nothing Then
+            Out.AppendLine("cursor: " & App.RunningInteraction.Cursor.ToString())
             For Each Node In App.RunningInteraction.InteractionGraphics.OverlayClientGraphics
                 For Each Strip In Node.LineStrips
                     Dim C = Strip.CoordinateSet.Coordinates
