@@ -114,9 +114,7 @@ Public Class ControlDefinitions
                                         ByVal ClientId As Object, Optional ByVal DescriptionText As String = "", Optional ByVal ToolTipText As String = "",
                                         Optional ByVal StandardIcon As Object = Nothing, Optional ByVal LargeIcon As Object = Nothing) As ButtonDefinition
         If Items.Exists(Function(d) d.InternalName = InternalName) Then Throw New ArgumentException(InternalName & " exists")
-        Dim Button As New ButtonDefinition With {.App = App, .InternalName = InternalName, .DisplayName = DisplayName}
-        Items.Add(Button)
-        Return Button
+        Return Added(New ButtonDefinition With {.App = App, .InternalName = InternalName, .DisplayName = DisplayName})
     End Function
 End Class
 
@@ -325,15 +323,11 @@ Public Class GraphicsDataSets
     Inherits ItemList(Of GraphicsDataSet)
 
     Public Function CreateColorSet(ByVal DataSetId As Integer) As GraphicsColorSet
-        Dim NewSet As New GraphicsColorSet With {.Parent = Me, .Id = DataSetId}
-        Items.Add(NewSet)
-        Return NewSet
+        Return Added(New GraphicsColorSet With {.Parent = Me, .Id = DataSetId})
     End Function
 
     Public Function CreateCoordinateSet(ByVal DataSetId As Integer) As GraphicsCoordinateSet
-        Dim NewSet As New GraphicsCoordinateSet With {.Parent = Me, .Id = DataSetId}
-        Items.Add(NewSet)
-        Return NewSet
+        Return Added(New GraphicsCoordinateSet With {.Parent = Me, .Id = DataSetId})
     End Function
 End Class
 
@@ -341,9 +335,7 @@ Public Class ClientGraphics
     Inherits ItemList(Of GraphicsNode)
 
     Public Function AddNode(ByVal NodeId As Integer) As GraphicsNode
-        Dim Node As New GraphicsNode With {.Parent = Me}
-        Items.Add(Node)
-        Return Node
+        Return Added(New GraphicsNode With {.Parent = Me})
     End Function
 End Class
 

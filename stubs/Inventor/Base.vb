@@ -33,6 +33,11 @@ Public Class ItemList(Of T)
         End Get
     End Property
 
+    Friend Function Added(ByVal Item As T) As T
+        Items.Add(Item)
+        Return Item
+    End Function
+
     Public Function GetEnumerator() As IEnumerator(Of T) Implements IEnumerable(Of T).GetEnumerator
         Return New List(Of T)(Items).GetEnumerator()
     End Function

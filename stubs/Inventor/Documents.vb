@@ -42,9 +42,7 @@ Public Class GeneralNotes
 
     ''' <summary>The note is as wide as its text, measured at the StyleOverride's FontSize.</summary>
     Public Function AddFitted(ByVal Position As Point2d, ByVal FormattedText As String) As GeneralNote
-        Dim Note As New GeneralNote With {.Parent = Me, .Width = TextMeasure.Width(FormattedText, Nothing)}
-        Items.Add(Note)
-        Return Note
+        Return Added(New GeneralNote With {.Parent = Me, .Width = TextMeasure.Width(FormattedText, Nothing)})
     End Function
 End Class
 
@@ -66,9 +64,7 @@ Public Class SketchedSymbolDefinitions
     End Sub
 
     Public Function Add(ByVal Name As String) As SketchedSymbolDefinition
-        Dim Definition As New SketchedSymbolDefinition(Name)
-        Items.Add(Definition)
-        Return Definition
+        Return Added(New SketchedSymbolDefinition(Name))
     End Function
 End Class
 
@@ -95,9 +91,7 @@ Public Class SketchedSymbols
 
     ''' <summary>Inventor's own Add also takes rotation, scale and prompt strings; none is needed.</summary>
     Public Function Add(ByVal SketchedSymbolDefinition As SketchedSymbolDefinition, ByVal Position As Point2d) As SketchedSymbol
-        Dim Symbol As New SketchedSymbol With {.Parent = Me, .Definition = SketchedSymbolDefinition, .Position = Position}
-        Items.Add(Symbol)
-        Return Symbol
+        Return Added(New SketchedSymbol With {.Parent = Me, .Definition = SketchedSymbolDefinition, .Position = Position})
     End Function
 End Class
 
@@ -211,8 +205,7 @@ Public Class BrowserNode
     End Sub
 
     Friend Function Add(ByVal Node As BrowserNode) As BrowserNode
-        BrowserNodes.Items.Add(Node)
-        Return Node
+        Return BrowserNodes.Added(Node)
     End Function
 
     ''' <summary>A definition's node keeps its visibility on the definition.</summary>

@@ -17,9 +17,7 @@ Public Class DrawingSketch
     ''' <summary>A SketchPoint is used as it is; a Point2d becomes a new sketch point.</summary>
     Friend Function PointOf(ByVal Point As Object) As SketchPoint
         If TypeOf Point Is SketchPoint Then Return Point
-        Dim NewPoint As New SketchPoint With {.Sketch = Me, .X = Point.X, .Y = Point.Y}
-        SketchPoints.Items.Add(NewPoint)
-        Return NewPoint
+        Return SketchPoints.Added(New SketchPoint With {.Sketch = Me, .X = Point.X, .Y = Point.Y})
     End Function
 
     Friend Function Entities() As IEnumerable(Of SketchEntity)
@@ -158,9 +156,7 @@ Public Class SketchLines
 
     ''' <summary>Each end is a SketchPoint (shared) or a Point2d (a new sketch point).</summary>
     Public Function AddByTwoPoints(ByVal StartPoint As Object, ByVal EndPoint As Object) As SketchLine
-        Dim Line As New SketchLine With {.Sketch = Sketch, .StartSketchPoint = Sketch.PointOf(StartPoint), .EndSketchPoint = Sketch.PointOf(EndPoint)}
-        Items.Add(Line)
-        Return Line
+        Return Added(New SketchLine With {.Sketch = Sketch, .StartSketchPoint = Sketch.PointOf(StartPoint), .EndSketchPoint = Sketch.PointOf(EndPoint)})
     End Function
 End Class
 
@@ -173,9 +169,7 @@ Public Class SketchCircles
     End Sub
 
     Public Function AddByCenterRadius(ByVal CenterPoint As Object, ByVal Radius As Double) As SketchCircle
-        Dim Circle As New SketchCircle With {.Sketch = Sketch, .CenterSketchPoint = Sketch.PointOf(CenterPoint), .Radius = Radius}
-        Items.Add(Circle)
-        Return Circle
+        Return Added(New SketchCircle With {.Sketch = Sketch, .CenterSketchPoint = Sketch.PointOf(CenterPoint), .Radius = Radius})
     End Function
 End Class
 
@@ -188,9 +182,7 @@ Public Class SketchArcs
     End Sub
 
     Public Function AddByCenterStartSweepAngle(ByVal CenterPoint As Object, ByVal Radius As Double, ByVal StartAngle As Double, ByVal SweepAngle As Double) As SketchArc
-        Dim Arc As New SketchArc With {.Sketch = Sketch, .CenterSketchPoint = Sketch.PointOf(CenterPoint), .Radius = Radius, .StartAngle = StartAngle, .SweepAngle = SweepAngle}
-        Items.Add(Arc)
-        Return Arc
+        Return Added(New SketchArc With {.Sketch = Sketch, .CenterSketchPoint = Sketch.PointOf(CenterPoint), .Radius = Radius, .StartAngle = StartAngle, .SweepAngle = SweepAngle})
     End Function
 End Class
 
@@ -228,8 +220,7 @@ Public Class TextBoxes
         Lines.AddByTwoPoints(Lines(Lines.Count).EndSketchPoint, Lines(Lines.Count - 2).StartSketchPoint)
         Box.BoundaryGeometry.Items.AddRange(Lines.Items.Skip(Lines.Count - 4))
         Box.Place()
-        Items.Add(Box)
-        Return Box
+        Return Added(Box)
     End Function
 End Class
 
@@ -292,9 +283,7 @@ Public Class AttributeSets
     End Sub
 
     Public Function Add(ByVal AttributeSetName As String) As AttributeSet
-        Dim NewSet As New AttributeSet With {.Name = AttributeSetName, .Parent = Me}
-        Items.Add(NewSet)
-        Return NewSet
+        Return Added(New AttributeSet With {.Name = AttributeSetName, .Parent = Me})
     End Function
 
     Public Function NameIsUsed(ByVal AttributeSetName As String) As Boolean
@@ -312,9 +301,7 @@ Public Class AttributeSet
     End Sub
 
     Public Function Add(ByVal AttributeName As String, ByVal ValueType As ValueTypeEnum, ByVal Value As Object) As Attribute
-        Dim NewAttribute As New Attribute With {.Name = AttributeName, .Value = Value}
-        Items.Add(NewAttribute)
-        Return NewAttribute
+        Return Added(New Attribute With {.Name = AttributeName, .Value = Value})
     End Function
 
     Public Sub Delete()
@@ -370,8 +357,7 @@ Public Class Profiles
     Public Function AddForSolid(Optional ByVal Combine As Boolean = True, Optional ByVal Entities As ObjectCollection = Nothing) As Profile
         Dim NewProfile As New Profile
         NewProfile.Entities.Items.AddRange(Entities.Items)
-        Items.Add(NewProfile)
-        Return NewProfile
+        Return Added(NewProfile)
     End Function
 End Class
 
@@ -383,8 +369,6 @@ Public Class SketchFillRegions
     Inherits ItemList(Of SketchFillRegion)
 
     Public Function Add(ByVal Profile As Profile) As SketchFillRegion
-        Dim Region As New SketchFillRegion With {.Profile = Profile}
-        Items.Add(Region)
-        Return Region
+        Return Added(New SketchFillRegion With {.Profile = Profile})
     End Function
 End Class
