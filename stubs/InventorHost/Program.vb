@@ -15,8 +15,23 @@ Module Program
         Dim AddIn As New WeldSymbol.Generator
         AddIn.Activate(New ApplicationAddInSite(App), True)
         Console.WriteLine("Drawing open, add-in loaded. Actions: click, place, esc, move, pick, down, up, menu, select, rotate, scale, part, drawing, show, quit")
+        ' Input is read on its own thread, so that windows keep getting their events meanwhile (a
+        ' dialog hears only after it closed that it lost activation).
+        Dim Input As New Concurrent.BlockingCollection(Of String)
+        Dim Reader As New Threading.Thread(Sub()
+                                               Do
+                                                   Dim Typed = Console.ReadLine()
+                                                   Input.Add(If(Typed, "quit"))
+                                                   If Typed Is Nothing Then Exit Do
+                                               Loop
+                                           End Sub) With {.IsBackground = True}
+        Reader.Start()
         Do
-            Dim Words = If(Console.ReadLine(), "quit").Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim Line As String = Nothing
+            While Not Input.TryTake(Line, 20)
+                System.Windows.Forms.Application.DoEvents()
+            End While
+            Dim Words = Line.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
             If Words.Length = 0 Then Continue Do
             If Words(0) = "quit" Then Exit Do
             Try

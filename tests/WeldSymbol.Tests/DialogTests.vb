@@ -20,15 +20,11 @@ Public Class DialogTests
     End Function
 
     ''' <summary>
-    ''' What the window system would deliver but does not here: under xvfb-run there is no window
-    ''' manager, so Mono never activates or deactivates the dialog, and SendKeys (sent to the active
-    ''' window) reaches nothing. These go through the controls' own message and event methods.
+    ''' Keystrokes and clicks go through the controls' own message and event methods, so that no
+    ''' other window can take them.
     ''' </summary>
     Private Shared Sub Raise(ByVal c As Control, ByVal Name As String, ByVal Arg As Object)
         GetType(Control).GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {Arg})
-    End Sub
-    Private Shared Sub Activation(ByVal f As Form, ByVal Active As Boolean) ' WM_ACTIVATE
-        Raise(f, "WndProc", Message.Create(f.Handle, 6, New IntPtr(If(Active, 1, 0)), IntPtr.Zero))
     End Sub
     Private Shared Sub Press(ByVal c As Control, ByVal Key As Keys)
         Raise(c, "OnKeyDown", New KeyEventArgs(Keys.Control Or Key))
@@ -84,7 +80,6 @@ Public Class DialogTests
         Dim Host As New Session
         SaveData(PathFolderDLL, "Favorite.dat", {"\оо\1", "", "2\к\"})
         Open(Sub(f)
-                 Activation(f, True)                                       ' as a window manager does
                  f.tbcWeldSymbol.SelectedTab = f.tbpOption
                  f.txtA.SelectAll() : Type(f.txtA, "1.5.7x")
                  f.txtAlpha.SelectAll() : Type(f.txtAlpha, "45")
@@ -95,9 +90,12 @@ Public Class DialogTests
                  Assert.Equal({"1,57", "40", "1a0"}, {f.txtA.Text, f.txtAlpha.Text, f.txtF.Text})
                  f.chkTypeArrow.Checked = True
                  f.tbcWeldSymbol.SelectedTab = f.tbpEdit                   ' where Ok is
-                 f.btnOk.PerformClick()
-                 Activation(f, False)                                      ' when Ok hides the dialog
+                 f.btnOk.PerformClick()                                    ' hides it: it loses activation
              End Sub)
+        For Wait = 1 To 40                        ' the window manager's word of that may come after Ok
+            System.Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(25)
+        Next
         Dim Options = {"1,57", "5", "0", "8", "3", "10", "5", "7", "40", "0,25", "True"}
         Assert.Equal(Options, LoadStringData(PathFolderDLL, "Option.dat"))
         Assert.Equal({"\оо\1", "2\к\"}, LoadStringData(PathFolderDLL, "Favorite.dat"))

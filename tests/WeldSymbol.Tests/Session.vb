@@ -16,12 +16,17 @@ Friend Class Session
         SaveData(PathFolderDLL, "Favorite.dat", New String() {})
     End Sub
 
-    ''' <summary>Runs Action; when a form of type TForm shows meanwhile, Answer gets it.</summary>
+    ''' <summary>
+    ''' Runs Action; when a form of type TForm shows meanwhile, Answer gets it once the window manager
+    ''' has made it active (or after two seconds).
+    ''' </summary>
     Friend Shared Sub Answering(Of TForm As Form)(ByVal Answer As Action(Of TForm), ByVal Action As Action)
-        Dim Watch As New Timer With {.Interval = 50}
+        Dim Watch As New Timer With {.Interval = 50}, Waited = 0
         AddHandler Watch.Tick, Sub()
                                    Dim Shown = System.Windows.Forms.Application.OpenForms.OfType(Of TForm).FirstOrDefault(Function(f) f.Visible)
                                    If Shown Is Nothing Then Return
+                                   Waited += 1
+                                   If Form.ActiveForm IsNot Shown And Waited < 40 Then Return
                                    Watch.Stop()
                                    Answer(Shown)
                                End Sub
