@@ -73,6 +73,8 @@ Public Class DialogTests
                          End Sub)
         Assert.False(Again.PressOk)
         Assert.Equal(Work, LoadStringData(PathFolderDLL, "Work.dat"))
+        Open(Sub(f) f.btnOk.PerformClick())
+        Assert.Equal(Work, LoadStringData(PathFolderDLL, "Work.dat"))          ' no second space before \Ra
     End Sub
 
     <Fact>

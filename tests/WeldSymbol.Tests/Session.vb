@@ -18,7 +18,8 @@ Friend Class Session
 
     ''' <summary>
     ''' Runs Action; when a form of type TForm shows meanwhile, Answer gets it once the window manager
-    ''' has made it active (or after two seconds).
+    ''' has had a quarter second to make it active (two seconds at most): a dialog closed before that
+    ''' never hears that it lost activation.
     ''' </summary>
     Friend Shared Sub Answering(Of TForm As Form)(ByVal Answer As Action(Of TForm), ByVal Action As Action)
         Dim Watch As New Timer With {.Interval = 50}, Waited = 0
@@ -26,7 +27,7 @@ Friend Class Session
                                    Dim Shown = System.Windows.Forms.Application.OpenForms.OfType(Of TForm).FirstOrDefault(Function(f) f.Visible)
                                    If Shown Is Nothing Then Return
                                    Waited += 1
-                                   If Form.ActiveForm IsNot Shown And Waited < 40 Then Return
+                                   If (Form.ActiveForm IsNot Shown Or Waited < 5) And Waited < 40 Then Return
                                    Watch.Stop()
                                    Answer(Shown)
                                End Sub
