@@ -3,6 +3,11 @@
 ' placing symbols) to them.
 
 Public Class Application
+    ''' <summary>The host's own right-click menus: for no symbol, one sketched symbol, several.</summary>
+    Friend Shared ReadOnly ViewMenu As String() = {"HostPan", "HostZoomAll", "HostZoomWindow", "HostSpin"}
+    Friend Shared ReadOnly OneSymbolMenu As String() = {"HostRepeat", "HostDelete", "HostEditSymbol", "HostCopy", "HostProperties",
+        "HostRotate", "HostScale", "HostEditDefinition"}.Concat(ViewMenu).Concat({"HostHelp"}).ToArray()
+    Friend Shared ReadOnly SymbolsMenu As String() = {"HostRepeat", "HostEditSymbol", "HostEditDefinition", "HostDelete"}.Concat(ViewMenu).ToArray()
     ''' <summary>The one GetObject hands out: the Application created last.</summary>
     Friend Shared Running As Application
     Public Property ActiveDocument As Document
@@ -63,14 +68,10 @@ Public Class Application
     ''' several, otherwise Pan, Zoom All, Zoom Window and Spin) and hands it to the add-in's handlers.
     ''' </summary>
     Public Function RightClick() As CommandBar
-        Dim Names = {"HostPan", "HostZoomAll", "HostZoomWindow", "HostSpin"}
+        Dim Names = ViewMenu
         Dim Drawing = TryCast(ActiveDocument, DrawingDocument)
         If Drawing IsNot Nothing AndAlso Drawing.SelectSet.Type = SelectionTypeEnum.kDrawingSketchedSymbolSelectionSet Then
-            If Drawing.SelectSet.Count = 1 Then
-                Names = {"HostRepeat", "HostDelete", "HostEditSymbol", "HostCopy", "HostProperties", "HostRotate", "HostScale", "HostEditDefinition"}.Concat(Names).Concat({"HostHelp"}).ToArray()
-            Else
-                Names = {"HostRepeat", "HostEditSymbol", "HostEditDefinition", "HostDelete"}.Concat(Names).ToArray()
-            End If
+            Names = If(Drawing.SelectSet.Count = 1, OneSymbolMenu, SymbolsMenu)
         End If
         Dim Bar As New CommandBar("ContextMenu")
         For Each Name In Names
@@ -89,9 +90,7 @@ Public Class CommandManager
     Friend Sub New(ByVal App As Application)
         Me.App = App
         ControlDefinitions = New ControlDefinitions With {.App = App}
-        For Each Name In {"DrawingSymbolsCmd", "SketchInsertionPtCmd", "HostPan", "HostZoomAll", "HostZoomWindow", "HostSpin",
-                          "HostRepeat", "HostDelete", "HostEditSymbol", "HostCopy", "HostProperties", "HostRotate", "HostScale",
-                          "HostEditDefinition", "HostHelp"}
+        For Each Name In {"DrawingSymbolsCmd", "SketchInsertionPtCmd"}.Concat(Application.OneSymbolMenu)
             ControlDefinitions.Items.Add(New ControlDefinition With {.App = App, .InternalName = Name, .DisplayName = Name.Replace("Host", "")})
         Next
     End Sub
