@@ -86,8 +86,7 @@ Public Class PlacingTests
         Host.App.MouseInput("move", 18, 12)
         Host.App.RightClick()
         Host.Click("WeldOk")
-        Dim Leader = Session.BaseLines(Host.Drawing.SketchedSymbolDefinitions(1))
-        Assert.Equal({14.0, 12}, {Leader.Last().EndSketchPoint.Geometry.X, Leader.Last().EndSketchPoint.Geometry.Y})
+        Assert.Equal({14.0, 12}, Session.EndOfLeader(Host.Drawing.SketchedSymbolDefinitions(1)))
     End Sub
 
     <Fact>

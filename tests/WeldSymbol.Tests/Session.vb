@@ -85,6 +85,11 @@ Friend Class Session
         Return Drawing.SketchedSymbolDefinitions(Drawing.SketchedSymbolDefinitions.Count)
     End Function
 
+    Friend Shared Function EndOfLeader(ByVal Definition As SketchedSymbolDefinition) As Double()
+        Dim Point = BaseLines(Definition).Last().EndSketchPoint.Geometry
+        Return {Point.X, Point.Y}
+    End Function
+
     Friend Shared Function BaseLines(ByVal Definition As SketchedSymbolDefinition) As SketchLine()
         Return Definition.Sketch.SketchLines.Where(Function(l) l.AttributeSets.NameIsUsed("BaseLine")).ToArray()
     End Function

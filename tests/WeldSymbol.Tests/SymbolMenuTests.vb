@@ -19,11 +19,6 @@ Public Class SymbolMenuTests
         Return Host.App.RightClick().Controls.Select(Function(c) c.InternalName & If(c.ControlDefinition.Enabled, "", " disabled")).ToArray()
     End Function
 
-    Private Shared Function EndOfLeader(ByVal Host As Session) As Double()
-        Dim Point = Session.BaseLines(Host.Drawing.SketchedSymbolDefinitions(1)).Last().EndSketchPoint.Geometry
-        Return {Point.X, Point.Y}
-    End Function
-
     <Fact>
     Public Sub MenuOffersCopyEditAndResetForOneWeldSymbolOnly()
         Dim Host = Placed()
@@ -71,7 +66,7 @@ Public Class SymbolMenuTests
                                           End Sub, Sub() Host.Click("WeldEdit"))
         Host.Click("WeldOk")
 
-        Assert.Equal({15.0, 13}, EndOfLeader(Host))
+        Assert.Equal({15.0, 13}, Session.EndOfLeader(Host.Drawing.SketchedSymbolDefinitions(1)))
         Dim Sketch = Host.Drawing.SketchedSymbolDefinitions(1).Sketch
         Assert.Contains(Sketch.SketchLines, Function(l) l.StartSketchPoint.Geometry.X = 15 AndAlso l.StartSketchPoint.Geometry.Y = 13 AndAlso l.EndSketchPoint.Geometry.Y = 13)
         Assert.Equal({"5", "77", "Доп"}, Sketch.TextBoxes.Select(Function(t) t.Text))
@@ -94,7 +89,7 @@ Public Class SymbolMenuTests
             Host.App.MouseInput("move", 15, 13)
             Host.App.MouseInput("up", 15, 13)
             Cancel()
-            Assert.Equal({14.0, 12}, EndOfLeader(Host))
+            Assert.Equal({14.0, 12}, Session.EndOfLeader(Host.Drawing.SketchedSymbolDefinitions(1)))
             Assert.Equal(Lines, Host.Drawing.SketchedSymbolDefinitions(1).Sketch.SketchLines.Count)
             Assert.Null(Host.App.TransactionManager.CurrentTransaction)
             Assert.Null(Host.App.RunningInteraction)
