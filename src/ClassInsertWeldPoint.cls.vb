@@ -249,8 +249,8 @@ Imports Inventor
     End Sub
 
     ''' <summary>
-    ''' Builds the next "GostWeld:N" definition. N is one more than the number of definitions whose
-    ''' name starts with "GostWeld:". For example, with GostWeld:1 and GostWeld:2 present the new
+    ''' Builds the next "GostWeld:N" definition. N is one more than the highest number after
+    ''' "GostWeld:" in the definitions' names. For example, with only GostWeld:2 present the new
     ''' one is GostWeld:3.
     ''' </summary>
     Private Sub CreateSketchSymDefInsertWeldPoint()
@@ -287,7 +287,7 @@ Imports Inventor
                 ' "GostWeld:" is nine characters long, so this is a prefix match.
                 If Mid(oSketchedSymDef.Name, 1, 9) = "GostWeld:" Then
 
-                    QtyBefore = QtyBefore + 1
+                    QtyBefore = Math.Max(QtyBefore, CInt(Val(Mid(oSketchedSymDef.Name, 10))))
 
                 End If
 

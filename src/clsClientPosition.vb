@@ -381,7 +381,7 @@ Public Class clsClientPosition
             ' Direction from the second point to the insert point, matching the argument order
             ' used for Gamma.
             Angle1 = GetAngle(oPointCoords(9), oPointCoords(10), oPointCoords(6), oPointCoords(7))
-            Angle = Angle1 + Alpha * ReverseLine * ReverseArrow
+            Angle = Angle1 + Alpha * ReverseArrow
 
             length = h * (Math.Cos(Alpha) - Math.Sin(Alpha))
             oPointCoords(0) = InsertX + length * Math.Cos(Angle1)
@@ -411,7 +411,7 @@ Public Class clsClientPosition
             Dim Angle1 As Double
 
             Angle1 = GetAngle(oPointCoords(6), oPointCoords(7), oPointCoords(3), oPointCoords(4))
-            Angle = Angle1 + Alpha * ReverseLine * ReverseArrow
+            Angle = Angle1 + Alpha * ReverseArrow
 
             If Angle <= 90 And Angle >= 0 Then
                 oPointCoords(0) = InsertX + h * Math.Cos(Angle)

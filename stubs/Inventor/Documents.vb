@@ -64,6 +64,7 @@ Public Class SketchedSymbolDefinitions
     End Sub
 
     Public Function Add(ByVal Name As String) As SketchedSymbolDefinition
+        If Items.Exists(Function(d) d.Name = Name) Then Throw New ArgumentException(Name & " exists")
         Return Added(New SketchedSymbolDefinition(Name))
     End Function
 End Class

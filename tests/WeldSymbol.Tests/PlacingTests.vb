@@ -105,6 +105,33 @@ Public Class PlacingTests
         Assert.True((Barb.Y - 10) * 4 - (Barb.X - 10) * 2 < 0, "the barb lies right of the leader")
     End Sub
 
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub ReversingTheArrowAfterAClickOfAReversedTextFlipsTheBarb(ByVal FilledArrow As Boolean)
+        Dim Host As New Session(Nothing, FilledArrow)
+        Host.StartPlacing()
+        Host.App.MouseInput("move", 14, 12)
+        Host.App.RightClick()
+        Host.Click("WeldReverseLine")
+        Host.MoveAndPick(14, 12)
+        Host.Click("WeldReverseArrow")
+        Host.App.MouseInput("move", 17, 12)
+        Host.App.RightClick()
+        Host.Click("WeldOk")
+        Dim Leader = Session.BaseLines(Host.Drawing.SketchedSymbolDefinitions(1))
+        Dim Barb = Leader(If(FilledArrow, 1, 0)).StartSketchPoint.Geometry
+        Assert.True((Barb.Y - 10) * 4 - (Barb.X - 10) * 2 < 0, "the barb lies right of the leader")
+    End Sub
+
+    <Fact>
+    Public Sub ANewDefinitionIsNumberedPastTheHighestOne()
+        Dim Host As New Session
+        Host.Drawing.SketchedSymbolDefinitions.Add("GostWeld:2")
+        Host.StartPlacing()
+        Assert.Equal("GostWeld:3", Host.FinishPlacing(14, 12).Name)
+    End Sub
+
     <Fact>
     Public Sub EditTextRebuildsThePreviewWithTheNewText()
         Dim Host As New Session({"5", "", "", "", "False", "False"})
