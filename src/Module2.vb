@@ -200,9 +200,8 @@ Module Module2
 
         For Each SketchLine In DrawSketch.SketchLines
 
-            j = j + 1
-
             If SketchLine.AttributeSets.NameIsUsed("BaseLine") Then
+                j = j + 1
                 ReDim Preserve BaseLine(j - 1)
                 BaseLine(j - 1) = SketchLine
             End If

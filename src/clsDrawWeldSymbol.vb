@@ -629,7 +629,7 @@ Public Class clsDrawWeldSymbol
         ' Sketch point 1 is kept because DrawSymbol moves it rather than recreating it.
         If oSketch.SketchPoints.Count > 1 Then
             Dim Poit As SketchPoint
-            For i = 2 To (oSketch.SketchPoints.Count)
+            For i = oSketch.SketchPoints.Count To 2 Step -1
                 Poit = oSketch.SketchPoints(i)
                 Poit.Delete()
             Next

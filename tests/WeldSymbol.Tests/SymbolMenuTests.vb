@@ -53,6 +53,8 @@ Public Class SymbolMenuTests
     <Fact>
     Public Sub EditDragsTheEndPointEditsTheTextAndOkRedrawsInPlace()
         Dim Host = Placed()
+        Dim Sketch = Host.Drawing.SketchedSymbolDefinitions(1).Sketch
+        Sketch.SketchPoints.Add(New Point2d(1, 1)) : Sketch.SketchPoints.Add(New Point2d(2, 2))     ' the user's own points
         MenuFor(Host, 1)
         Host.Click("EditExistSymbol")
         Host.App.MouseInput("down", 14.1, 12)
@@ -67,7 +69,6 @@ Public Class SymbolMenuTests
         Host.Click("WeldOk")
 
         Assert.Equal({15.0, 13}, Session.EndOfLeader(Host.Drawing.SketchedSymbolDefinitions(1)))
-        Dim Sketch = Host.Drawing.SketchedSymbolDefinitions(1).Sketch
         Assert.Contains(Sketch.SketchLines, Function(l) l.StartSketchPoint.Geometry.X = 15 AndAlso l.StartSketchPoint.Geometry.Y = 13 AndAlso l.EndSketchPoint.Geometry.Y = 13)
         Assert.Equal({"5", "77", "Доп"}, Sketch.TextBoxes.Select(Function(t) t.Text))
         Assert.Equal(1, Host.Drawing.SketchedSymbolDefinitions.Count)
