@@ -201,6 +201,8 @@ Public Class Generator
 
         iPicture = ImageToPictureConverter.Convert(smImage)
         iPictureLarge = ImageToPictureConverter.Convert(sfImage)
+        smImage.Dispose()
+        sfImage.Dispose()
 
         ' Its internal name "WeldButton" is what Activate looks up on the command bar.
         oWeldButton = oCtrlDef.AddButtonDefinition("Сварка ЕСКД", "WeldButton", _

@@ -459,6 +459,7 @@ Public Class clsClientPosition
         oDialogData = New frmWeldEdit
         oDialogData.tbpOption.Enabled = False
         oDialogData.ShowDialog()
+        oDialogData.Dispose()
 
         Call LoadDataFromFile()
 

@@ -364,6 +364,7 @@ Imports VB = Microsoft.VisualBasic
         ' The options tab is disabled, so only work values can change in this dialog. Afterwards
         ' they are reloaded and all overlay graphics are rebuilt with the new sizes.
         fdlg.ShowDialog()
+        fdlg.Dispose()
         'Get Original Option Value in file data.
         LoadDataFromFile()
 

@@ -73,6 +73,8 @@ Public Class frmWeldEdit
     ''' </summary>
     Private Sub tbpEdit_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles tbpEdit.Paint
         'Изменяем размер холста для рисования
+        If oG IsNot Nothing Then oG.Dispose()
+        If m_objDrawingSurface IsNot Nothing Then m_objDrawingSurface.Dispose()
         m_objDrawingSurface = New Bitmap(tbpEdit.ClientSize.Width, tbpEdit.ClientSize.Height, Imaging.PixelFormat.Format24bppRgb)
         FormDrawWeldSymbol(chkCircle.Checked, chkAssembly.Checked, CenterX, CenterY)
         Dim objG As Graphics
@@ -123,9 +125,10 @@ Public Class frmWeldEdit
     ''' </summary>
     Public Sub FormDrawWeldSymbol(ByVal DrawCircleSymbol As Boolean, ByVal DrawAssemblySymbol As Boolean, ByVal X As Integer, ByVal Y As Integer)
         'Изменяем размер холста для рисования
+        If oG IsNot Nothing Then oG.Dispose()
+        If m_objDrawingSurface IsNot Nothing Then m_objDrawingSurface.Dispose()
         m_objDrawingSurface = New Bitmap(tbpEdit.ClientSize.Width, tbpEdit.ClientSize.Height, Imaging.PixelFormat.Format24bppRgb)
         'Будем рисовать на холсте
-        oG = tbpEdit.CreateGraphics()
         oG = Graphics.FromImage(m_objDrawingSurface)
 
         'цвет заполнения: 
@@ -149,6 +152,7 @@ Public Class frmWeldEdit
             oG.DrawLine(MyDrawGrIncl, X, Y, X, Y - 40)
             oG.DrawLine(MyDrawGrIncl, X, Y - 40, X - 25, Y - 40)
         End If
+        MyDrawGrIncl.Dispose()
     End Sub
 
     ''' <summary>
