@@ -818,8 +818,8 @@ Public Class clsClientPosition
         f = DataOption(5) / 10
         g = DataOption(6) / 10
         h = DataOption(7) / 10
-        ' Example: 45 gives 45 * 3.14 / 180 = 0.785 radians.
-        Alpha = DataOption(8) * 3.14 / 180
+        ' Example: 45 gives 45 * Pi / 180 = 0.785 radians.
+        Alpha = DataOption(8) * Pi / 180
         LineWidth = DataOption(9) / 10
         TypeArrow = DataOption(10)
         ' g must already be loaded, because it is passed as the text height when the widths are

@@ -673,8 +673,8 @@ Public Class clsDrawWeldSymbol
         f = OpeSet(5) / 10
         g = OpeSet(6) / 10
         h = OpeSet(7) / 10
-        ' Converts degrees with 3.14 as pi, so 30 gives about 0.5233.
-        Alpha = OpeSet(8) * 3.14 / 180
+        ' Converts degrees to radians, so 30 gives about 0.5236.
+        Alpha = OpeSet(8) * Pi / 180
         LineWidth = OpeSet(9) / 10
         FillTypeArrow = OpeSet(10)
     End Sub

@@ -632,8 +632,8 @@ Imports VB = Microsoft.VisualBasic
         f = dbData(5) / 10
         g = dbData(6) / 10
         h = dbData(7) / 10
-        ' A stored 30 gives 30*3.14/180, about 0.5233 radians.
-        Alpha = (dbData(8) * 3.14) / 180
+        ' A stored 30 gives 30*Pi/180, about 0.5236 radians.
+        Alpha = (dbData(8) * Pi) / 180
         LineWidth = dbData(9) / 10
         TypeArrow = CBool(dbData(10))
         '-----------------------------------------------------------------------
