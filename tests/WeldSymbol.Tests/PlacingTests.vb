@@ -89,38 +89,23 @@ Public Class PlacingTests
         Assert.Equal({14.0, 12}, Session.EndOfLeader(Host.Drawing.SketchedSymbolDefinitions(1)))
     End Sub
 
-    <Fact>
-    Public Sub ReversedTextAndArrowAreDrawnOnTheOtherSide()
-        Dim Host As New Session({"5", "", "", "", "False", "False"})
+    <Theory>
+    <InlineData(False, False)>
+    <InlineData(True, False)>
+    <InlineData(True, True)>
+    Public Sub ReversedTextAndArrowAreDrawnOnTheOtherSide(ByVal ArrowAfterAClick As Boolean, ByVal FilledArrow As Boolean)
+        Dim Host As New Session({"5", "", "", "", "False", "False"}, FilledArrow)
         Host.StartPlacing()
         Host.App.MouseInput("move", 14, 12)
         Host.App.RightClick()
         Host.Click("WeldReverseLine")
+        If ArrowAfterAClick Then Host.MoveAndPick(14, 12)                   ' the barb stays put from here on
         Host.Click("WeldReverseArrow")
-        Dim Definition = Host.FinishPlacing(14, 12)
+        Dim Definition = Host.FinishPlacing(14, 12)                         ' a point picked twice is drawn once
         Dim Sketch = Definition.Sketch
         Assert.Equal("-1", Sketch.AttributeSets("WeldSymbol")("ReverseLine").Value)
         Assert.Contains(Sketch.SketchLines, Function(l) l.StartSketchPoint.Geometry.X = 14 AndAlso l.EndSketchPoint.Geometry.Y = 12 AndAlso l.EndSketchPoint.Geometry.X < 13)
-        Dim Barb = Session.BaseLines(Definition)(0).StartSketchPoint.Geometry
-        Assert.True((Barb.Y - 10) * 4 - (Barb.X - 10) * 2 < 0, "the barb lies right of the leader")
-    End Sub
-
-    <Theory>
-    <InlineData(False)>
-    <InlineData(True)>
-    Public Sub ReversingTheArrowAfterAClickOfAReversedTextFlipsTheBarb(ByVal FilledArrow As Boolean)
-        Dim Host As New Session(Nothing, FilledArrow)
-        Host.StartPlacing()
-        Host.App.MouseInput("move", 14, 12)
-        Host.App.RightClick()
-        Host.Click("WeldReverseLine")
-        Host.MoveAndPick(14, 12)
-        Host.Click("WeldReverseArrow")
-        Host.App.MouseInput("move", 17, 12)
-        Host.App.RightClick()
-        Host.Click("WeldOk")
-        Dim Leader = Session.BaseLines(Host.Drawing.SketchedSymbolDefinitions(1))
-        Dim Barb = Leader(If(FilledArrow, 1, 0)).StartSketchPoint.Geometry
+        Dim Barb = Session.BaseLines(Definition)(If(FilledArrow, 1, 0)).StartSketchPoint.Geometry
         Assert.True((Barb.Y - 10) * 4 - (Barb.X - 10) * 2 < 0, "the barb lies right of the leader")
     End Sub
 
