@@ -40,7 +40,7 @@ Imports Inventor
 
             Dim oTrans As Transaction
             Dim oTransMngr As TransactionManager
-            Dim oRotate As ControlDefinition
+            Dim oDrawingSymbols As ControlDefinition
 
             ' Attaches to an Inventor instance that is already running, so this fails if none is
             ' running.
@@ -61,9 +61,9 @@ Imports Inventor
             eTerminateInsertDrawSym = oApp.CommandManager.UserInputEvents
 
             'Вызов команды вставки символа
-            oRotate = oApp.CommandManager.ControlDefinitions.Item("DrawingSymbolsCmd")
+            oDrawingSymbols = oApp.CommandManager.ControlDefinitions.Item("DrawingSymbolsCmd")
 
-            oRotate.Execute()
+            oDrawingSymbols.Execute()
 
         End If
 

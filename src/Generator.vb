@@ -107,7 +107,7 @@ Public Class Generator
         Dim sfImage As System.Drawing.Image
         Dim sPath As String = GetPathFolder(Reflection.Assembly.GetExecutingAssembly.Location)
 
-        Dim oDicere_A As Inventor.ButtonDefinition
+        Dim oBack As Inventor.ButtonDefinition
         Dim oEdit As Inventor.ButtonDefinition
         Dim oOk As Inventor.ButtonDefinition
         Dim oCancel As Inventor.ButtonDefinition
@@ -135,7 +135,7 @@ Public Class Generator
         "Команда для смены направления стрелки", _
         "")
 
-        oDicere_A = oCtrlDef.AddButtonDefinition( _
+        oBack = oCtrlDef.AddButtonDefinition( _
         "Назад", _
         "WeldBack", _
         Inventor.CommandTypesEnum.kShapeEditCmdType, _
