@@ -172,9 +172,9 @@ Public Class clsDrawWeldSymbol
         'Построение круга на стыке линий
         If WeldCircle = True Then
             ' The circle has diameter d and is centred on the end node.
-            Dim NCAEI As SketchCircle = oSketch.SketchCircles.AddByCenterRadius(oSketch.SketchLines(EndNodeBaseLines).EndSketchPoint, d / 2)
+            Dim oSkeCir As SketchCircle = oSketch.SketchCircles.AddByCenterRadius(oSketch.SketchLines(EndNodeBaseLines).EndSketchPoint, d / 2)
             'устанавливаем круг как круг обозначения
-            NCAEI.AttributeSets.Add("WeldCircle")
+            oSkeCir.AttributeSets.Add("WeldCircle")
         End If
     End Sub
     Private Sub DrawAssemblySymbol()
@@ -300,23 +300,23 @@ Public Class clsDrawWeldSymbol
                 If Mid(word(w), 1, 1) = "\" And Mid(word(w), Len(word(w)), 1) = "\" Then 'Выравнивание двойного обозначения и русского
                     Dim OTextCur As Inventor.TextBox
                     If Reverse = 1 Then
-                        Dim VutTex As Boolean
+                        Dim IsUpperAlign As Boolean
                         Dim DeltaHgt As Double
                         Dim SkeLinWel(2) As SketchLine
-                        Dim TransPoitnAvo, TransPoitnAvw As Point2d
+                        Dim TransPointStart, TransPointNext As Point2d
                         'треугольная часть обозначения двойного импорта
                         Dim sSizeWel As Double = g
-                        TransPoitnAvo = oTG.CreatePoint2d(oPointText(0), StartPoY + sSizeWel * UpOrDown)
+                        TransPointStart = oTG.CreatePoint2d(oPointText(0), StartPoY + sSizeWel * UpOrDown)
                         oPointText(0) = oPointText(0) + sSizeWel * Math.Tan(Pi / 6)
-                        TransPoitnAvw = oTG.CreatePoint2d(oPointText(0), StartPoY)
-                        SkeLinWel(0) = oSketch.SketchLines.AddByTwoPoints(TransPoitnAvo, TransPoitnAvw)
+                        TransPointNext = oTG.CreatePoint2d(oPointText(0), StartPoY)
+                        SkeLinWel(0) = oSketch.SketchLines.AddByTwoPoints(TransPointStart, TransPointNext)
                         oPointText(0) = oPointText(0) + (sSizeWel + 2 * e) * Math.Tan(Pi / 6)
-                        TransPoitnAvw = oTG.CreatePoint2d(oPointText(0), StartPoY + (sSizeWel + 2 * e) * UpOrDown)
-                        SkeLinWel(1) = oSketch.SketchLines.AddByTwoPoints(SkeLinWel(0).EndSketchPoint, TransPoitnAvw)
+                        TransPointNext = oTG.CreatePoint2d(oPointText(0), StartPoY + (sSizeWel + 2 * e) * UpOrDown)
+                        SkeLinWel(1) = oSketch.SketchLines.AddByTwoPoints(SkeLinWel(0).EndSketchPoint, TransPointNext)
                         '    'русское обозначение сварки
                         SymText = Mid(word(w), 2, Len(word(w)) - 2)
                         DeltaHgt = Delta_g(SymText, g)
-                        VutTex = UpperAlign(SymText)
+                        IsUpperAlign = UpperAlign(SymText)
                         If UpOrDown = 1 Then
                             OTextCur = oSketch.TextBoxes.AddFitted(oTG.CreatePoint2d(oPointText(0), oPointText(1) - DeltaHgt), "<StyleOverride FontSize='" & g & "'>" & SymText & "</StyleOverride>")
                         ElseIf UpOrDown = -1 Then
@@ -329,22 +329,22 @@ Public Class clsDrawWeldSymbol
                             OTextCur.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextRight
                         End If
                         OTextCur.ShowBoundaries = True
-                        If VutTex = False Then
+                        If IsUpperAlign = False Then
                             OTextCur.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextMiddle
                         End If
                         ' The width of a text box is read from its second boundary line after
                         ' justification, so the cursor advances by the drawn width.
                         Dim LenthTex As Double = OTextCur.BoundaryGeometry(2).RangeBox.MaxPoint.X - OTextCur.BoundaryGeometry(2).RangeBox.MinPoint.X
                         oPointText(0) = oPointText(0) + LenthTex
-                        TransPoitnAvw = oTG.CreatePoint2d(oPointText(0), StartPoY + (sSizeWel + 2 * e) * UpOrDown)
-                        SkeLinWel(2) = oSketch.SketchLines.AddByTwoPoints(SkeLinWel(1).EndSketchPoint, TransPoitnAvw)
+                        TransPointNext = oTG.CreatePoint2d(oPointText(0), StartPoY + (sSizeWel + 2 * e) * UpOrDown)
+                        SkeLinWel(2) = oSketch.SketchLines.AddByTwoPoints(SkeLinWel(1).EndSketchPoint, TransPointNext)
                     ElseIf Reverse = -1 Then
                         '    'русское обозначение сварки
                         SymText = Mid(word(w), 2, Len(word(w)) - 2)
-                        Dim VutTex As Boolean
+                        Dim IsUpperAlign As Boolean
                         Dim DeltaHgt As Double
                         DeltaHgt = Delta_g(SymText, g)
-                        VutTex = UpperAlign(SymText)
+                        IsUpperAlign = UpperAlign(SymText)
                         If UpOrDown = 1 Then
                             OTextCur = oSketch.TextBoxes.AddFitted(oTG.CreatePoint2d(oPointText(0), oPointText(1) - DeltaHgt), "<StyleOverride FontSize='" & g & "'>" & SymText & "</StyleOverride>")
                         ElseIf UpOrDown = -1 Then
@@ -357,31 +357,31 @@ Public Class clsDrawWeldSymbol
                             OTextCur.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextRight
                         End If
                         OTextCur.ShowBoundaries = True
-                        If VutTex = False Then
+                        If IsUpperAlign = False Then
                             OTextCur.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextMiddle
                         End If
                         Dim LenthTex As Double = OTextCur.BoundaryGeometry(2).RangeBox.MaxPoint.X - OTextCur.BoundaryGeometry(2).RangeBox.MinPoint.X
                         oPointText(0) = oPointText(0) - LenthTex
-                        Dim TransPointAvi(2) As SketchLine
-                        Dim TransPoitnAvo, TransPoitnAvw, TransPoitnAvi As Point2d
+                        Dim SkeLinWel(2) As SketchLine
+                        Dim TransPointStart, TransPointNext As Point2d
                         'разделка двойного импорта
-                        TransPoitnAvo = oTG.CreatePoint2d(oPointText(0) + LenthTex, StartPoY + (2 * e + g) * UpOrDown)
-                        TransPoitnAvi = oTG.CreatePoint2d(oPointText(0), TransPoitnAvo.Y)
-                        TransPointAvi(0) = oSketch.SketchLines.AddByTwoPoints(TransPoitnAvo, TransPoitnAvi)
+                        TransPointStart = oTG.CreatePoint2d(oPointText(0) + LenthTex, StartPoY + (2 * e + g) * UpOrDown)
+                        TransPointNext = oTG.CreatePoint2d(oPointText(0), TransPointStart.Y)
+                        SkeLinWel(0) = oSketch.SketchLines.AddByTwoPoints(TransPointStart, TransPointNext)
                         oPointText(0) = oPointText(0) - (g + 2 * e) * Math.Tan(Pi / 6)
-                        TransPoitnAvi = oTG.CreatePoint2d(oPointText(0), StartPoY)
-                        TransPointAvi(1) = oSketch.SketchLines.AddByTwoPoints(TransPointAvi(0).EndSketchPoint, TransPoitnAvi)
+                        TransPointNext = oTG.CreatePoint2d(oPointText(0), StartPoY)
+                        SkeLinWel(1) = oSketch.SketchLines.AddByTwoPoints(SkeLinWel(0).EndSketchPoint, TransPointNext)
                         oPointText(0) = oPointText(0) - g * Math.Tan(Pi / 6)
-                        TransPoitnAvi = oTG.CreatePoint2d(oPointText(0), StartPoY + g * UpOrDown)
-                        TransPointAvi(2) = oSketch.SketchLines.AddByTwoPoints(TransPointAvi(1).EndSketchPoint, TransPoitnAvi)
+                        TransPointNext = oTG.CreatePoint2d(oPointText(0), StartPoY + g * UpOrDown)
+                        SkeLinWel(2) = oSketch.SketchLines.AddByTwoPoints(SkeLinWel(1).EndSketchPoint, TransPointNext)
                     End If
                 Else
                     SymText = word(w)
-                    Dim VutTex As Boolean
+                    Dim IsUpperAlign As Boolean
                     Dim DeltaHgt As Double
                     Dim OTextCur As Inventor.TextBox
                     DeltaHgt = Delta_g(SymText, g)
-                    VutTex = UpperAlign(SymText)
+                    IsUpperAlign = UpperAlign(SymText)
                     If UpOrDown = 1 Then
                         OTextCur = oSketch.TextBoxes.AddFitted(oTG.CreatePoint2d(oPointText(0), oPointText(1) - DeltaHgt), "<StyleOverride FontSize='" & g & "'>" & SymText & "</StyleOverride>")
                     ElseIf UpOrDown = -1 Then
@@ -394,7 +394,7 @@ Public Class clsDrawWeldSymbol
                         OTextCur.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextRight
                     End If
                     OTextCur.ShowBoundaries = True
-                    If VutTex = False Then
+                    If IsUpperAlign = False Then
                         OTextCur.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextMiddle
                     End If
                     oPointText(0) = oPointText(0) + (OTextCur.BoundaryGeometry(2).RangeBox.MaxPoint.X - OTextCur.BoundaryGeometry(2).RangeBox.MinPoint.X) * Reverse
@@ -440,34 +440,34 @@ Public Class clsDrawWeldSymbol
         oPointText(1) = StartPoY - f * Math.Sin(Gamma) + e * Math.Cos(Gamma) * Reverse
         Dim SymText As String = "<StyleOverride FontSize='" & g & "'>" & SymbolData(2) & "</StyleOverride>"
         UpTextPoint = oTG.CreatePoint2d(oPointText(0), oPointText(1))
-        Dim ATUl As Inventor.TextBox = oSketch.TextBoxes.AddFitted(UpTextPoint, SymText)
+        Dim oAddText As Inventor.TextBox = oSketch.TextBoxes.AddFitted(UpTextPoint, SymText)
         If Reverse = 1 Then
             ' Leaders pointing into the left half plane use the other justification and a rotation
             ' of Gamma - Pi, so the text stays upright.
             If Gamma <= Pi / 2 Or Gamma >= 1.5 * Pi Then
-                ATUl.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextRight
-                ATUl.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextUpper
+                oAddText.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextRight
+                oAddText.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextUpper
             Else
-                ATUl.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextLeft
-                ATUl.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextLower
+                oAddText.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextLeft
+                oAddText.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextLower
             End If
         ElseIf Reverse = -1 Then
             If Gamma <= Pi / 2 Or Gamma >= 1.5 * Pi Then
-                ATUl.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextRight
-                ATUl.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextLower
+                oAddText.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextRight
+                oAddText.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextLower
             Else
-                ATUl.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextLeft
-                ATUl.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextUpper
+                oAddText.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextLeft
+                oAddText.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextUpper
             End If
         End If
-        ATUl.ShowBoundaries = True
+        oAddText.ShowBoundaries = True
         ' All four boundary lines are rotated together so the box moves as one. The pivot is the
         ' corner that matches the justification chosen above.
         Dim ReveObjeCol As ObjectCollection = oApp.TransientObjects.CreateObjectCollection
-        ReveObjeCol.Add(ATUl.BoundaryGeometry(1))
-        ReveObjeCol.Add(ATUl.BoundaryGeometry(2))
-        ReveObjeCol.Add(ATUl.BoundaryGeometry(3))
-        ReveObjeCol.Add(ATUl.BoundaryGeometry(4))
+        ReveObjeCol.Add(oAddText.BoundaryGeometry(1))
+        ReveObjeCol.Add(oAddText.BoundaryGeometry(2))
+        ReveObjeCol.Add(oAddText.BoundaryGeometry(3))
+        ReveObjeCol.Add(oAddText.BoundaryGeometry(4))
         If Reverse = 1 Then
             If Gamma <= Pi / 2 Or Gamma >= 1.5 * Pi Then
                 oLine = ReveObjeCol(4)
@@ -490,7 +490,7 @@ Public Class clsDrawWeldSymbol
             End If
         End If
         ' Keeps the text box aligned with the last leader line if that line is later moved.
-        oSketch.GeometricConstraints.AddParallel(oSketch.SketchLines(EndNodeBaseLines), ATUl.BoundaryGeometry(2))
+        oSketch.GeometricConstraints.AddParallel(oSketch.SketchLines(EndNodeBaseLines), oAddText.BoundaryGeometry(2))
     End Sub
     Private Sub DrawAddDownTextLine()
         If SymbolData(3) = "" Then Exit Sub
@@ -502,30 +502,30 @@ Public Class clsDrawWeldSymbol
         oPointText(1) = StartPoY - f * Math.Sin(Gamma) - e * Math.Cos(Gamma) * Reverse
         UpTextPoint = oTG.CreatePoint2d(oPointText(0), oPointText(1))
         Dim SymText As String = "<StyleOverride FontSize='" & g & "'>" & SymbolData(3) & "</StyleOverride>"
-        Dim ATUl As Inventor.TextBox = oSketch.TextBoxes.AddFitted(UpTextPoint, SymText)
+        Dim oAddText As Inventor.TextBox = oSketch.TextBoxes.AddFitted(UpTextPoint, SymText)
         If Reverse = 1 Then
             If Gamma <= Pi / 2 Or Gamma >= 1.5 * Pi Then
-                ATUl.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextRight
-                ATUl.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextLower
+                oAddText.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextRight
+                oAddText.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextLower
             Else
-                ATUl.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextLeft
-                ATUl.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextUpper
+                oAddText.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextLeft
+                oAddText.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextUpper
             End If
         ElseIf Reverse = -1 Then
             If Gamma <= Pi / 2 Or Gamma >= 1.5 * Pi Then
-                ATUl.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextRight
-                ATUl.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextUpper
+                oAddText.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextRight
+                oAddText.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextUpper
             Else
-                ATUl.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextLeft
-                ATUl.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextLower
+                oAddText.HorizontalJustification = HorizontalTextAlignmentEnum.kAlignTextLeft
+                oAddText.VerticalJustification = VerticalTextAlignmentEnum.kAlignTextLower
             End If
         End If
-        ATUl.ShowBoundaries = True
+        oAddText.ShowBoundaries = True
         Dim ReveObjeCol As ObjectCollection = oApp.TransientObjects.CreateObjectCollection
-        ReveObjeCol.Add(ATUl.BoundaryGeometry(1))
-        ReveObjeCol.Add(ATUl.BoundaryGeometry(2))
-        ReveObjeCol.Add(ATUl.BoundaryGeometry(3))
-        ReveObjeCol.Add(ATUl.BoundaryGeometry(4))
+        ReveObjeCol.Add(oAddText.BoundaryGeometry(1))
+        ReveObjeCol.Add(oAddText.BoundaryGeometry(2))
+        ReveObjeCol.Add(oAddText.BoundaryGeometry(3))
+        ReveObjeCol.Add(oAddText.BoundaryGeometry(4))
         If Reverse = 1 Then
             If Gamma <= Pi / 2 Or Gamma >= 1.5 * Pi Then
                 oLine = ReveObjeCol(2)
@@ -547,7 +547,7 @@ Public Class clsDrawWeldSymbol
                 oSketch.RotateSketchObjects(ReveObjeCol, UpTextPoint, Gamma - Pi)
             End If
         End If
-        oSketch.GeometricConstraints.AddParallel(oSketch.SketchLines(EndNodeBaseLines), ATUl.BoundaryGeometry(2))
+        oSketch.GeometricConstraints.AddParallel(oSketch.SketchLines(EndNodeBaseLines), oAddText.BoundaryGeometry(2))
     End Sub
     Private Function Delta_g(ByVal Text As String, ByVal FontSize As Double) As Double
         'определение длин прыжков
@@ -581,10 +581,10 @@ Public Class clsDrawWeldSymbol
         If Rdel_g_puncmark = True Then
             Del_g = -FontSize * 0.5
         End If
-        Dim IsGostStand As TextStyle = oApp.ActiveDocument.StylesManager.ActiveStandardStyle.ActiveObjectDefaults.SketchTextStyle
+        Dim ActiveTextStyle As TextStyle = oApp.ActiveDocument.StylesManager.ActiveStandardStyle.ActiveObjectDefaults.SketchTextStyle
         ' The 0.2 shift applies only when no descender letter was found. Fonts whose name does not
         ' start with "gost" also add the letter д to the list.
-        If LCase(Mid(IsGostStand.Font, 1, 4)) <> "gost" Then
+        If LCase(Mid(ActiveTextStyle.Font, 1, 4)) <> "gost" Then
             If (Rdel_g = False And ((InStr(Text, "\") <> 0 Or InStr(Text, "/") <> 0 Or InStr(Text, "Щ") <> 0 Or InStr(Text, "щ") <> 0 Or InStr(Text, ",") <> 0 Or InStr(Text, ";") <> 0 Or InStr(Text, "Д") <> 0) Or InStr(Text, "ц") Or InStr(Text, "Ц") Or InStr(Text, "д") <> 0)) Then Del_g = FontSize * 0.2
         Else
             If (Rdel_g = False And ((InStr(Text, "\") <> 0 Or InStr(Text, "/") <> 0 Or InStr(Text, "Щ") <> 0 Or InStr(Text, "щ") <> 0 Or InStr(Text, ",") <> 0 Or InStr(Text, ";") <> 0 Or InStr(Text, "Д") <> 0) Or InStr(Text, "ц") Or InStr(Text, "Ц"))) Then Del_g = FontSize * 0.2
@@ -662,20 +662,20 @@ Public Class clsDrawWeldSymbol
         ' The active document must be a drawing, or this assignment throws.
         oDraw = oApp.ActiveDocument
         oTG = oApp.TransientGeometry
-        Dim OpeSet As System.Array = LoadStringData(PathFolderDLL, "Option.dat")
+        Dim DataOption As System.Array = LoadStringData(PathFolderDLL, "Option.dat")
         ' The API takes lengths in centimetres, and every stored length is scaled by 1/10 before
         ' use. Option.dat must hold at least 11 entries.
-        a = OpeSet(0) / 10
-        b = OpeSet(1) / 10
-        c = OpeSet(2) / 10
-        d = OpeSet(3) / 10
-        e = OpeSet(4) / 10
-        f = OpeSet(5) / 10
-        g = OpeSet(6) / 10
-        h = OpeSet(7) / 10
+        a = DataOption(0) / 10
+        b = DataOption(1) / 10
+        c = DataOption(2) / 10
+        d = DataOption(3) / 10
+        e = DataOption(4) / 10
+        f = DataOption(5) / 10
+        g = DataOption(6) / 10
+        h = DataOption(7) / 10
         ' Converts degrees to radians, so 30 gives about 0.5236.
-        Alpha = OpeSet(8) * Pi / 180
-        LineWidth = OpeSet(9) / 10
-        FillTypeArrow = OpeSet(10)
+        Alpha = DataOption(8) * Pi / 180
+        LineWidth = DataOption(9) / 10
+        FillTypeArrow = DataOption(10)
     End Sub
 End Class

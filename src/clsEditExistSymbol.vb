@@ -575,19 +575,19 @@ Imports VB = Microsoft.VisualBasic
     End Sub
     Private Sub DrawCircleSymbol(ByVal X As Double, ByVal Y As Double, ByVal QtyLine As Integer)
         Dim Symbol1() As Double
-        Dim tPC As Double
+        Dim Angle As Double
         Dim i As Integer
 
         ' QtyLine segments need QtyLine+1 points, so the last point, at angle 2*Pi, closes the
         ' circle. With 10 segments that is 33 doubles in steps of 36 degrees, on diameter d around
-        ' the reference point. tPC*i/3 turns the array index into the point number.
+        ' the reference point. Angle*i/3 turns the array index into the point number.
         If SpecialSymData(0) = True Then
             ReDim Symbol1((QtyLine + 1) * 3 - 1)
-            tPC = (2 * Pi) / QtyLine
+            Angle = (2 * Pi) / QtyLine
 
             For i = 0 To (Symbol1.Length - 2) Step 3
-                Symbol1(i) = X + d / 2 * Cos(tPC * i / 3)
-                Symbol1(i + 1) = Y + d / 2 * Sin(tPC * i / 3)
+                Symbol1(i) = X + d / 2 * Cos(Angle * i / 3)
+                Symbol1(i + 1) = Y + d / 2 * Sin(Angle * i / 3)
                 Symbol1(i + 2) = 0
             Next i
         Else
