@@ -137,7 +137,7 @@ Imports Inventor
 
                     End If
 
-                    aSym = CType(oDraw.ActiveSheet.SketchedSymbols.Item(i), SketchedSymbol)
+                    aSym = oDraw.ActiveSheet.SketchedSymbols.Item(i)
 
                     'Цикл определения количества наборов атрибутов
                     For Each aAttrSet In aSym.Definition.Sketch.AttributeSets
@@ -344,7 +344,7 @@ Imports Inventor
 
         'Размещение символа интерфейса точки вставки на панели отладки
         'в папке Sketched Symbols
-        oTempNode = CType(oApp.ActiveDocument, Document).BrowserPanes.Item _
+        oTempNode = oApp.ActiveDocument.BrowserPanes.Item _
             ("DlHierarchy").TopNode
 
         ' Takes the last node under the fourth child of the first top-level node. This depends on

@@ -9,7 +9,6 @@ Imports Inventor
 Public Class clsClientPosition
 
     'declaration variables
-    Dim Pi As Double = 4 * Math.Atan(1)
     Dim oApp As Inventor.Application
     'variables which contains the data from file option.dat
     Dim a As Double

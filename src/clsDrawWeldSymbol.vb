@@ -3,7 +3,6 @@ Imports WeldSymbol.Module2
 Imports Microsoft.Win32
 <System.Runtime.InteropServices.ComVisibleAttribute(False)> _
 Public Class clsDrawWeldSymbol
-    Dim Pi As Double = 4 * Math.Atan(1)
     'Основные переменные
     Dim oApp As Inventor.Application
     Dim oDraw As DrawingDocument
@@ -599,7 +598,7 @@ Public Class clsDrawWeldSymbol
             TextPart = Mid(Text, i, 1)
             ' Returns False when the text is empty or holds only the characters - + = *. Such text
             ' is centred vertically instead of aligned to its top.
-            If Not CStr(TextPart) = "-" And Not CStr(TextPart) = "+" And Not CStr(TextPart) = "=" And Not CStr(TextPart) = "*" Then
+            If Not TextPart = "-" And Not TextPart = "+" And Not TextPart = "=" And Not TextPart = "*" Then
                 ValUpp = True
             End If
         Next i

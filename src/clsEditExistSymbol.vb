@@ -81,7 +81,7 @@ Imports VB = Microsoft.VisualBasic
         'Get CancelOk Key Event 
         oCancelOk = oInteraction.KeyboardEvents
         oIG = oInteraction.InteractionGraphics
-        GetCollectionsClientGraphic(CByte(255), CByte(0), CByte(0))
+        GetCollectionsClientGraphic(255, 0, 0)
 
         'Start InteractionEvents.
         oInteraction.Start()
@@ -376,7 +376,7 @@ Imports VB = Microsoft.VisualBasic
         For k = oIG.OverlayClientGraphics.Count To 1 Step -1
             oIG.OverlayClientGraphics.Item(k).Delete()
         Next
-        GetCollectionsClientGraphic(CByte(255), CByte(0), CByte(0))
+        GetCollectionsClientGraphic(255, 0, 0)
         DrawClientGraphic(MousePosition(0), MousePosition(1))
     End Sub
 
