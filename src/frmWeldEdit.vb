@@ -72,10 +72,6 @@ Public Class frmWeldEdit
     ''' Each paint rebuilds the picture from both checkboxes at the tab page's current client size.
     ''' </summary>
     Private Sub tbpEdit_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles tbpEdit.Paint
-        'Изменяем размер холста для рисования
-        If oG IsNot Nothing Then oG.Dispose()
-        If m_objDrawingSurface IsNot Nothing Then m_objDrawingSurface.Dispose()
-        m_objDrawingSurface = New Bitmap(tbpEdit.ClientSize.Width, tbpEdit.ClientSize.Height, Imaging.PixelFormat.Format24bppRgb)
         FormDrawWeldSymbol(chkCircle.Checked, chkAssembly.Checked, CenterX, CenterY)
         Dim objG As Graphics
         objG = e.Graphics
